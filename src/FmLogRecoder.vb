@@ -1,4 +1,4 @@
-Imports DalvoVio.Core
+Imports YanLib.Core
 
 Public Class FmLogRecoder
     Private alreadyCopyOrSaveLog As Boolean = False
