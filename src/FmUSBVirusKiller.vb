@@ -48,7 +48,7 @@ Public Class FmUSBVirusKiller
     ''' 更新資訊網址
     ''' </summary>
     ''' <remarks></remarks>
-    Private ReadOnly appInfoLink As String = "https://apps.example/applications/appsinfo.json"
+    Private ReadOnly appInfoLink As String = If(Environment.GetEnvironmentVariable("USBVIRUSKILLER_APPINFO_LINK"), "https://apps.example/applications/appsinfo.json")
     ''' <summary>
     ''' 執行緒－＞病毒移除
     ''' </summary>
