@@ -45,7 +45,7 @@ Public Class FmLogRecoder
         End Select
     End Sub
 
-    Private Sub FmLogRecoder_Closing(sender As Object, e As FormClosingEventArgs) Handles Me.Closing
+    Private Sub FmLogRecoder_Closing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         ' The flag is set only by a copy or an export, so answering No keeps the window and its
         ' unsaved log open.
         If alreadyCopyOrSaveLog = False Then

@@ -314,9 +314,9 @@ Public Class FmUSBVirusKiller
             Dim virusFiles() As String = {"autorun.inf", "ntdelect.com"}
             For Each vf As String In virusFiles
                 If My.Computer.FileSystem.FileExists(selectedDisk & vf) Then
-                    LogRecoder(String.Format("Find {1} at {0}.", vf, selectedDisk))
+                    LogRecoder(String.Format("Find {0} at {1}.", vf, selectedDisk))
                     My.Computer.FileSystem.DeleteFile(selectedDisk & vf)
-                    LogRecoder(String.Format("Deleted {1} at {0}.", vf, selectedDisk))
+                    LogRecoder(String.Format("Deleted {0} at {1}.", vf, selectedDisk))
                 End If
             Next
 
