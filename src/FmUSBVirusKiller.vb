@@ -363,7 +363,7 @@ Public Class FmUSBVirusKiller
             End If
 
             '-保護目錄
-            If GetSetProtect = True Then
+            If IsProtectVirus = True Then
 
                 ' A folder named autorun.inf takes the path a worm would need for an autorun.inf
                 ' file. This step must stay after the file deletion above, or CreateDirectory
