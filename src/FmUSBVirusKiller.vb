@@ -168,6 +168,10 @@ Public Class FmUSBVirusKiller
 
         If MsgBox("處理完畢後將跳出通知訊息，在此之前請勿關閉本程式視窗。" & vbCrLf & vbCrLf & "按下是 (Yes) 繼續操作，按下否 (No) 中斷操作。", CType(MsgBoxStyle.Exclamation + MsgBoxStyle.YesNo + MsgBoxStyle.MsgBoxSetForeground, MsgBoxStyle), "USBVirusKiller") = MsgBoxResult.Yes Then
 
+            ' A new recorder starts each run's log, and it is the one shown when the run ends.
+            fmLogRecoder = New FmLogRecoder
+            LogRecoder(String.Format("Start to kill {0} virus.", If(cbDisk.SelectedIndex = 0, "Computer", "Computer and " + cbDisk.SelectedItem.ToString)))
+
             threadKillVirus = New Thread(AddressOf KillVirus)
             ' The array order must match params(0) (the drive text) and params(1) (the protect
             ' flag) in KillVirus.
@@ -176,10 +180,6 @@ Public Class FmUSBVirusKiller
             ' The panel stays disabled and the marquee runs until KillVirusSuccessfully restores
             ' the idle state.
             FormController(False, True)
-
-            ' A new recorder starts each run's log, and it is the one shown when the run ends.
-            fmLogRecoder = New FmLogRecoder
-            LogRecoder(String.Format("Start to kill {0} virus.", If(cbDisk.SelectedIndex = 0, "Computer", "Computer and " + cbDisk.SelectedItem.ToString)))
 
         Else
 
