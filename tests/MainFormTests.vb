@@ -1,5 +1,4 @@
 Imports System.ComponentModel
-Imports System.IO
 Imports System.Net
 Imports System.Net.Sockets
 Imports System.Text
