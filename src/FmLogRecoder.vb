@@ -49,7 +49,7 @@ Public Class FmLogRecoder
         ' The flag is set only by a copy or an export, so answering No keeps the window and its
         ' unsaved log open.
         If alreadyCopyOrSaveLog = False Then
-            Dim result = MsgBox("尚未複製或儲存紀錄，若關閉視窗紀錄將會遺失且無法再檢閱。" & vbCrLf & vbCrLf & "確認離開？", MsgBoxStyle.Critical + MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.MsgBoxSetForeground, "USBVirusKiller")
+            Dim result = MsgBox("尚未複製或儲存紀錄，若關閉視窗紀錄將會遺失且無法再檢閱。" & vbCrLf & vbCrLf & "確認離開？", MsgBoxStyle.Critical + MsgBoxStyle.YesNo + MsgBoxStyle.MsgBoxSetForeground, "USBVirusKiller")
             If result = MsgBoxResult.No Then
                 e.Cancel = True
             End If

@@ -226,61 +226,19 @@ Public Class FmUSBVirusKiller
         Dim IsProtectVirus As Boolean = Boolean.Parse(params(1))
         Dim FlagProtectAgain As Boolean = False
 
-        '-刪除wscript.exe程序
-        For Each pItem As Process In Process.GetProcessesByName("wscript")
-            pItem.Kill()
-        Next
-
-        '-電腦為本機
-        If My.Computer.FileSystem.DirectoryExists(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\WindowsServices") Then
-            LogRecoder("Find folder [WindowsServices] at %AppData%\.")
-            Dim dirWindowsServices As New DirectoryInfo(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\WindowsServices")
-            '-脫掉唯讀，隱藏屬性
-            dirWindowsServices.Attributes = FileAttributes.Normal
-            LogRecoder("Cleared folder [WindowsServices] arrtibutes.")
-            Dim di() = dirWindowsServices.GetDirectories("*", SearchOption.AllDirectories)
-            For Each d In di
-                d.Attributes = FileAttributes.Normal
-                LogRecoder(String.Format("Cleared folder [{0}] attributes.", d.FullName))
-            Next
-            Dim fi() = dirWindowsServices.GetFiles("*", SearchOption.AllDirectories)
-            For Each v In fi
-                v.Attributes = FileAttributes.Normal
-                LogRecoder(String.Format("Cleared file [{0}] attributes.", v.FullName))
+        Try
+            '-刪除wscript.exe程序
+            For Each pItem As Process In Process.GetProcessesByName("wscript")
+                pItem.Kill()
             Next
 
-            '-刪除資料夾
+            '-電腦為本機
             If My.Computer.FileSystem.DirectoryExists(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\WindowsServices") Then
-                My.Computer.FileSystem.DeleteDirectory(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\WindowsServices", FileIO.DeleteDirectoryOption.DeleteAllContents)
-                LogRecoder("Deleted folder [WindowsServices] at %AppData%\.")
-            End If
-
-            '-檢查Startup項目
-            If My.Computer.FileSystem.FileExists(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\Microsoft\Windows\Start Menu\Programs\Startup\helper.lnk") Then
-                LogRecoder("Find helper.vbs startup item.")
-                My.Computer.FileSystem.DeleteFile(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\Microsoft\Windows\Start Menu\Programs\Startup\helper.lnk")
-                LogRecoder("Deleted helper.vbs startup item.")
-            End If
-        End If
-
-        '-檢查%Windir%\System32\kavo*
-        For Each kavofile As String In My.Computer.FileSystem.GetFiles("C:\Windows\System32")
-            ' Contains is case-sensitive, so only a lower-case "kavo" in the file path matches.
-            If kavofile.Contains("kavo") Then
-                LogRecoder(String.Format("Find kavo item ({0}) at [C:\Windows\System32]", kavofile))
-                My.Computer.FileSystem.DeleteFile(kavofile)
-                LogRecoder(String.Format("Deleted kavo item ({0}) at [C:\Windows\System32]", kavofile))
-            End If
-        Next kavofile
-
-        '-電腦為外加硬碟
-        If selectedDisk IsNot Nothing Then
-
-            If My.Computer.FileSystem.DirectoryExists(selectedDisk & "WindowsServices") Then
-                LogRecoder(String.Format("Find folder [WindowsServices] at {0}.", selectedDisk & "WindowsServices"))
-                Dim dirWindowsServices As New DirectoryInfo(selectedDisk & "WindowsServices")
-                '-脫掉唯讀、隱藏屬性
+                LogRecoder("Find folder [WindowsServices] at %AppData%\.")
+                Dim dirWindowsServices As New DirectoryInfo(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\WindowsServices")
+                '-脫掉唯讀，隱藏屬性
                 dirWindowsServices.Attributes = FileAttributes.Normal
+                LogRecoder("Cleared folder [WindowsServices] arrtibutes.")
                 Dim di() = dirWindowsServices.GetDirectories("*", SearchOption.AllDirectories)
                 For Each d In di
                     d.Attributes = FileAttributes.Normal
@@ -291,97 +249,147 @@ Public Class FmUSBVirusKiller
                     v.Attributes = FileAttributes.Normal
                     LogRecoder(String.Format("Cleared file [{0}] attributes.", v.FullName))
                 Next
-            End If
 
-
-            '-刪除資料夾
-            If My.Computer.FileSystem.DirectoryExists(selectedDisk & "WindowsServices") Then
-                ' This flag is set only here, so the "_" restore step runs only on drives where
-                ' the worm folder existed.
-                FlagProtectAgain = True
-                My.Computer.FileSystem.DeleteDirectory(selectedDisk & "WindowsServices", FileIO.DeleteDirectoryOption.DeleteAllContents)
-                LogRecoder(String.Format("Deleted folder [WindowsServices] at {0}.", selectedDisk))
-            End If
-
-            '-刪除*.lnk
-            For Each vLnk As String In My.Computer.FileSystem.GetFiles(selectedDisk, FileIO.SearchOption.SearchTopLevelOnly, "*.lnk")
-                LogRecoder(String.Format("Find lnk file at {0}.", selectedDisk))
-                My.Computer.FileSystem.DeleteFile(vLnk)
-                LogRecoder(String.Format("Deleted lnk file at {0}.", selectedDisk))
-            Next
-
-            '-檢查Autorun.inf與ntdelect.com檔案
-            Dim virusFiles() As String = {"autorun.inf", "ntdelect.com"}
-            For Each vf As String In virusFiles
-                If My.Computer.FileSystem.FileExists(selectedDisk & vf) Then
-                    LogRecoder(String.Format("Find {0} at {1}.", vf, selectedDisk))
-                    My.Computer.FileSystem.DeleteFile(selectedDisk & vf)
-                    LogRecoder(String.Format("Deleted {0} at {1}.", vf, selectedDisk))
+                '-刪除資料夾
+                If My.Computer.FileSystem.DirectoryExists(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\WindowsServices") Then
+                    My.Computer.FileSystem.DeleteDirectory(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\WindowsServices", FileIO.DeleteDirectoryOption.DeleteAllContents)
+                    LogRecoder("Deleted folder [WindowsServices] at %AppData%\.")
                 End If
-            Next
 
-            '-檢查第一層目錄下之Sub-Directory
-            For Each subDir As String In My.Computer.FileSystem.GetDirectories(selectedDisk)
-                ' System Volume Information is skipped because its contents are normally not
-                ' accessible.
-                If Not subDir.StartsWith(selectedDisk & "System Volume Information") Then
-                    Dim di As New DirectoryInfo(subDir)
-                    '- reset folder attributes
-                    di.Attributes = FileAttributes.Normal
+                '-檢查Startup項目
+                If My.Computer.FileSystem.FileExists(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\Microsoft\Windows\Start Menu\Programs\Startup\helper.lnk") Then
+                    LogRecoder("Find helper.vbs startup item.")
+                    My.Computer.FileSystem.DeleteFile(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\Microsoft\Windows\Start Menu\Programs\Startup\helper.lnk")
+                    LogRecoder("Deleted helper.vbs startup item.")
+                End If
+            End If
 
-                    Dim di1() = di.GetDirectories("*", SearchOption.AllDirectories)
-                    For Each d In di1
+            '-檢查%Windir%\System32\kavo*
+            For Each kavofile As String In My.Computer.FileSystem.GetFiles("C:\Windows\System32")
+                ' Contains is case-sensitive, so only a lower-case "kavo" in the file path matches.
+                If kavofile.Contains("kavo") Then
+                    LogRecoder(String.Format("Find kavo item ({0}) at [C:\Windows\System32]", kavofile))
+                    My.Computer.FileSystem.DeleteFile(kavofile)
+                    LogRecoder(String.Format("Deleted kavo item ({0}) at [C:\Windows\System32]", kavofile))
+                End If
+            Next kavofile
+
+            '-電腦為外加硬碟
+            If selectedDisk IsNot Nothing Then
+
+                If My.Computer.FileSystem.DirectoryExists(selectedDisk & "WindowsServices") Then
+                    LogRecoder(String.Format("Find folder [WindowsServices] at {0}.", selectedDisk & "WindowsServices"))
+                    Dim dirWindowsServices As New DirectoryInfo(selectedDisk & "WindowsServices")
+                    '-脫掉唯讀、隱藏屬性
+                    dirWindowsServices.Attributes = FileAttributes.Normal
+                    Dim di() = dirWindowsServices.GetDirectories("*", SearchOption.AllDirectories)
+                    For Each d In di
                         d.Attributes = FileAttributes.Normal
                         LogRecoder(String.Format("Cleared folder [{0}] attributes.", d.FullName))
                     Next
-                    Dim fi1() = di.GetFiles("*", SearchOption.AllDirectories)
-                    For Each v In fi1
+                    Dim fi() = dirWindowsServices.GetFiles("*", SearchOption.AllDirectories)
+                    For Each v In fi
                         v.Attributes = FileAttributes.Normal
                         LogRecoder(String.Format("Cleared file [{0}] attributes.", v.FullName))
                     Next
                 End If
-            Next subDir
-            '-檢查第一層目錄下之Files
-            Dim diRoot = New DirectoryInfo(selectedDisk).GetFiles
-            For Each f In diRoot
-                f.Attributes = FileAttributes.Normal
-                LogRecoder(String.Format("Cleared file [{0}] attributes.", f.FullName))
-            Next
 
-            '-移動資料夾內容、刪除資料夾
-            If FlagProtectAgain And My.Computer.FileSystem.DirectoryExists(selectedDisk & "_") Then
-                For Each ff As String In Directory.EnumerateDirectories(selectedDisk & "_")
-                    My.Computer.FileSystem.MoveDirectory(ff, selectedDisk & ff.Substring(ff.LastIndexOf("\") + 1))
-                    LogRecoder(String.Format("Moved folder [{0}] to [{1}].", ff, selectedDisk & ff.Substring(ff.LastIndexOf("\") + 1)))
-                Next ff
-                For Each ff As String In My.Computer.FileSystem.GetFiles(selectedDisk & "_")
-                    My.Computer.FileSystem.MoveFile(ff, selectedDisk & ff.Substring(ff.LastIndexOf("\") + 1))
-                    LogRecoder(String.Format("Moved file [{0}] to [{1}].", ff, selectedDisk & ff.Substring(ff.LastIndexOf("\") + 1)))
+
+                '-刪除資料夾
+                If My.Computer.FileSystem.DirectoryExists(selectedDisk & "WindowsServices") Then
+                    ' This flag is set only here, so the "_" restore step runs only on drives where
+                    ' the worm folder existed.
+                    FlagProtectAgain = True
+                    My.Computer.FileSystem.DeleteDirectory(selectedDisk & "WindowsServices", FileIO.DeleteDirectoryOption.DeleteAllContents)
+                    LogRecoder(String.Format("Deleted folder [WindowsServices] at {0}.", selectedDisk))
+                End If
+
+                '-刪除*.lnk
+                For Each vLnk As String In My.Computer.FileSystem.GetFiles(selectedDisk, FileIO.SearchOption.SearchTopLevelOnly, "*.lnk")
+                    LogRecoder(String.Format("Find lnk file at {0}.", selectedDisk))
+                    My.Computer.FileSystem.DeleteFile(vLnk)
+                    LogRecoder(String.Format("Deleted lnk file at {0}.", selectedDisk))
                 Next
-                My.Computer.FileSystem.DeleteDirectory(selectedDisk & "_", FileIO.DeleteDirectoryOption.DeleteAllContents)
-                LogRecoder(String.Format("Deleted folder [{0}].", selectedDisk & "_"))
+
+                '-檢查Autorun.inf與ntdelect.com檔案
+                Dim virusFiles() As String = {"autorun.inf", "ntdelect.com"}
+                For Each vf As String In virusFiles
+                    If My.Computer.FileSystem.FileExists(selectedDisk & vf) Then
+                        LogRecoder(String.Format("Find {0} at {1}.", vf, selectedDisk))
+                        My.Computer.FileSystem.DeleteFile(selectedDisk & vf)
+                        LogRecoder(String.Format("Deleted {0} at {1}.", vf, selectedDisk))
+                    End If
+                Next
+
+                '-檢查第一層目錄下之Sub-Directory
+                For Each subDir As String In My.Computer.FileSystem.GetDirectories(selectedDisk)
+                    ' System Volume Information is skipped because its contents are normally not
+                    ' accessible.
+                    If Not subDir.StartsWith(selectedDisk & "System Volume Information") Then
+                        Dim di As New DirectoryInfo(subDir)
+                        '- reset folder attributes
+                        di.Attributes = FileAttributes.Normal
+
+                        Dim di1() = di.GetDirectories("*", SearchOption.AllDirectories)
+                        For Each d In di1
+                            d.Attributes = FileAttributes.Normal
+                            LogRecoder(String.Format("Cleared folder [{0}] attributes.", d.FullName))
+                        Next
+                        Dim fi1() = di.GetFiles("*", SearchOption.AllDirectories)
+                        For Each v In fi1
+                            v.Attributes = FileAttributes.Normal
+                            LogRecoder(String.Format("Cleared file [{0}] attributes.", v.FullName))
+                        Next
+                    End If
+                Next subDir
+                '-檢查第一層目錄下之Files
+                Dim diRoot = New DirectoryInfo(selectedDisk).GetFiles
+                For Each f In diRoot
+                    f.Attributes = FileAttributes.Normal
+                    LogRecoder(String.Format("Cleared file [{0}] attributes.", f.FullName))
+                Next
+
+                '-移動資料夾內容、刪除資料夾
+                If FlagProtectAgain And My.Computer.FileSystem.DirectoryExists(selectedDisk & "_") Then
+                    For Each ff As String In Directory.EnumerateDirectories(selectedDisk & "_")
+                        My.Computer.FileSystem.MoveDirectory(ff, selectedDisk & ff.Substring(ff.LastIndexOf("\") + 1))
+                        LogRecoder(String.Format("Moved folder [{0}] to [{1}].", ff, selectedDisk & ff.Substring(ff.LastIndexOf("\") + 1)))
+                    Next ff
+                    For Each ff As String In My.Computer.FileSystem.GetFiles(selectedDisk & "_")
+                        My.Computer.FileSystem.MoveFile(ff, selectedDisk & ff.Substring(ff.LastIndexOf("\") + 1))
+                        LogRecoder(String.Format("Moved file [{0}] to [{1}].", ff, selectedDisk & ff.Substring(ff.LastIndexOf("\") + 1)))
+                    Next
+                    My.Computer.FileSystem.DeleteDirectory(selectedDisk & "_", FileIO.DeleteDirectoryOption.DeleteAllContents)
+                    LogRecoder(String.Format("Deleted folder [{0}].", selectedDisk & "_"))
+                End If
+
+                '-保護目錄
+                If IsProtectVirus = True Then
+
+                    ' A folder named autorun.inf takes the path a worm would need for an autorun.inf
+                    ' file. This step must stay after the file deletion above, or CreateDirectory
+                    ' meets an existing file at the same path.
+                    My.Computer.FileSystem.CreateDirectory(selectedDisk & "autorun.inf")
+                    LogRecoder(String.Format("Created folder [{0}].", selectedDisk & "autorun.inf"))
+                    Dim dirAttr As New DirectoryInfo(selectedDisk & "autorun.inf")
+                    ' Each attribute is a separate bit, so adding them gives the same value as Or.
+                    dirAttr.Attributes = FileAttributes.Archive + FileAttributes.Hidden + FileAttributes.ReadOnly + FileAttributes.System
+                    LogRecoder(String.Format("Added attributes to folder [{0}].", selectedDisk & "autorun.inf"))
+
+                End If
+
             End If
 
-            '-保護目錄
-            If IsProtectVirus = True Then
+            ' This event is raised on the worker thread, and its handler marshals itself to the UI
+            ' thread.
+            RaiseEvent eventKillVirusSccussfully()
 
-                ' A folder named autorun.inf takes the path a worm would need for an autorun.inf
-                ' file. This step must stay after the file deletion above, or CreateDirectory
-                ' meets an existing file at the same path.
-                My.Computer.FileSystem.CreateDirectory(selectedDisk & "autorun.inf")
-                LogRecoder(String.Format("Created folder [{0}].", selectedDisk & "autorun.inf"))
-                Dim dirAttr As New DirectoryInfo(selectedDisk & "autorun.inf")
-                ' Each attribute is a separate bit, so adding them gives the same value as Or.
-                dirAttr.Attributes = FileAttributes.Archive + FileAttributes.Hidden + FileAttributes.ReadOnly + FileAttributes.System
-                LogRecoder(String.Format("Added attributes to folder [{0}].", selectedDisk & "autorun.inf"))
-
-            End If
-
-        End If
-
-        ' This event is raised on the worker thread, and its handler marshals itself to the UI
-        ' thread.
-        RaiseEvent eventKillVirusSccussfully()
+        Catch ex As Exception When Not TypeOf ex Is ThreadAbortException
+            ' A file, folder or process that cannot be touched ends the run: the error is shown
+            ' instead of the success message, and the panel is enabled again.
+            MessageBox.Show(ex.Message)
+            FormController(True, False)
+        End Try
 
     End Sub
 
@@ -430,22 +438,23 @@ Public Class FmUSBVirusKiller
             Dim response As HttpWebResponse = HttpWebResponseUtility.CreateGetHttpWebResponse(appInfoLink, Nothing, Nothing, Nothing)
             Dim reader As New StreamReader(response.GetResponseStream, System.Text.Encoding.UTF8)
             Dim strJson As String = reader.ReadToEnd
+            response.Close()
             Dim jsonObj As Newtonsoft.Json.Linq.JObject = Newtonsoft.Json.JsonConvert.DeserializeObject(strJson)
             '--解析json
             Dim latestVersion As String = jsonObj("USBVirusKiller")("version").ToString
-            Dim appVersion As Integer = Integer.Parse(Generic.GetAppVersion.Replace(".", String.Empty))
-            Dim version As Integer = Integer.Parse(latestVersion.Replace(".", String.Empty))
+            Dim appVersion As Version = New Version(Generic.GetAppVersion)
+            Dim version As Version = New Version(latestVersion)
 
             If appVersion < version Then
                 RaiseEvent eventNoticeLatestVersionInfo(latestVersion, jsonObj("USBVirusKiller")("url").ToString, jsonObj("USBVirusKiller")("updateInfo").ToString)
             End If
 
-        Catch ex As WebException
+        Catch ex As Exception
             ' do nothing
 
         Finally
             ' The Finally block always replaces the "(Checking Version..)" title set on load, even
-            ' after a WebException. Invoke is needed because this runs on threadCheckAppVersion.
+            ' after an exception. Invoke is needed because this runs on threadCheckAppVersion.
             Me.Invoke(Sub()
                           Me.Text = String.Format("USB Virus Killer_v{0}", Generic.GetAppVersion)
                       End Sub)

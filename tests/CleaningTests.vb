@@ -66,6 +66,15 @@ Public Class CleaningTests
             Assert.Contains(String.Format("Find autorun.inf at {0}\.", drive), rows)
             Assert.Contains(String.Format("Deleted ntdelect.com at {0}\.", drive), rows)
         Next
+
+        ' A drive that is gone when the run reaches it ends the run with the error shown and the panel enabled.
+        Dim gone As New FmUSBVirusKiller
+        Dim shown As New List(Of String)
+        Ui.Run(gone, "FormController", False, True)
+        Ui.Answer(Ui.Box(DialogResult.OK, shown))
+        Ui.Run(gone, "KillVirus", New Object() {New Object() {"LABEL (" & Path.Combine(Path.GetTempPath, Path.GetRandomFileName) & ")", True}})
+        Assert.Contains("Could not find", shown.Single)
+        Assert.True(Ui.Control(Of Panel)(gone, "Panel1").Enabled)
     End Sub
 
 End Class

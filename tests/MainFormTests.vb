@@ -30,17 +30,20 @@ Public Class MainFormTests
         Dim listener As New HttpListener
         listener.Prefixes.Add("http://127.0.0.1:18731/")
         listener.Start()
-        listener.BeginGetContext(Sub(result)
-                                     Dim context = listener.EndGetContext(result)
-                                     Dim body = Encoding.UTF8.GetBytes("{""USBVirusKiller"": {""version"": ""9.9.9.9"", ""url"": ""http://127.0.0.1/USBVirusKiller.zip"", ""updateInfo"": ""Fix A; Fix B;""}}")
-                                     context.Response.OutputStream.Write(body, 0, body.Length)
-                                     context.Response.Close()
-                                 End Sub, Nothing)
+        Dim replies As New Queue(Of String)({"{""USBVirusKiller"": {""version"": ""9.9.9.9"", ""url"": ""http://127.0.0.1/USBVirusKiller.zip"", ""updateInfo"": ""Fix A; Fix B;""}}", "{""USBVirusKiller"": {""version"": ""next""}}"})
+        Dim answer As AsyncCallback = Nothing
+        answer = Sub(result)
+                     Dim context = listener.EndGetContext(result)
+                     Dim body = Encoding.UTF8.GetBytes(replies.Dequeue)
+                     context.Response.OutputStream.Write(body, 0, body.Length)
+                     context.Response.Close()
+                     If replies.Count > 0 Then listener.BeginGetContext(answer, Nothing)
+                 End Sub
+        listener.BeginGetContext(answer, Nothing)
 
         Dim main = Ui.ShowMain("http://127.0.0.1:18731/applications/appsinfo.json")
         Dim link = Ui.Control(Of LinkLabel)(main, "llbGetLatest")
         Ui.Pump(Function() link.Visible)
-        listener.Stop()
 
         Assert.True(link.Visible)
         Assert.Equal("最新版本 9.9.9.9 點我下載！", link.Text)
@@ -49,6 +52,13 @@ Public Class MainFormTests
         Assert.Equal("USB Virus Killer_v1.0.0.0", main.Text)
         Assert.Equal("Fix A; Fix B;", main.GetSetAppUpdateInfo)
         main.Hide()
+
+        ' A reply without a readable version shows no link and still drops the suffix.
+        Dim unreadable = Ui.ShowMain("http://127.0.0.1:18731/applications/appsinfo.json")
+        listener.Stop()
+        Assert.False(Ui.Control(Of LinkLabel)(unreadable, "llbGetLatest").Visible)
+        Assert.Equal("USB Virus Killer_v1.0.0.0", unreadable.Text)
+        unreadable.Hide()
     End Sub
 
     <Fact>
