@@ -34,7 +34,7 @@ Public Class FmUSBVirusKiller
     ''' 病毒移除完成時引發事件
     ''' </summary>
     ''' <remarks></remarks>
-    Private Event eventKillVirusSccussfully()
+    Private Event eventKillVirusSuccessfully()
     ''' <summary>
     ''' 顯示最新版本資訊的事件
     ''' </summary>
@@ -65,7 +65,7 @@ Public Class FmUSBVirusKiller
     Private Sub FmUSBVirusKiller_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
         ' Handlers are attached before any thread starts that could raise these events.
-        AddHandler eventKillVirusSccussfully, AddressOf KillVirusSuccessfully
+        AddHandler eventKillVirusSuccessfully, AddressOf KillVirusSuccessfully
         AddHandler eventNoticeLatestVersionInfo, AddressOf NoticeLatestVersionInfo
 
         FindRemovable()
@@ -166,7 +166,7 @@ Public Class FmUSBVirusKiller
             End Try
         End If
 
-        If MsgBox("處理完畢後將跳出通知訊息，在此之前請勿關閉本程式視窗。" & vbCrLf & vbCrLf & "按下是 (Yes) 繼續操作，按下否 (No) 中斷操作。", CType(MsgBoxStyle.Exclamation + MsgBoxStyle.YesNo + MsgBoxStyle.MsgBoxSetForeground, MsgBoxStyle), "USBVirusKiller") = MsgBoxResult.Yes Then
+        If MsgBox("處理完畢後將跳出通知訊息，在此之前請勿關閉本程式視窗。" & vbCrLf & vbCrLf & "按下是 (Yes) 繼續操作，按下否 (No) 中斷操作。", MsgBoxStyle.Exclamation + MsgBoxStyle.YesNo + MsgBoxStyle.MsgBoxSetForeground, "USBVirusKiller") = MsgBoxResult.Yes Then
 
             ' A new recorder starts each run's log, and it is the one shown when the run ends.
             fmLogRecoder = New FmLogRecoder
@@ -175,7 +175,7 @@ Public Class FmUSBVirusKiller
             threadKillVirus = New Thread(AddressOf KillVirus)
             ' The array order must match params(0) (the drive text) and params(1) (the protect
             ' flag) in KillVirus.
-            threadKillVirus.Start(New Object() {CStr(cbDisk.SelectedItem.ToString), CBool(cbProtect.Checked)})
+            threadKillVirus.Start(New Object() {cbDisk.SelectedItem.ToString, cbProtect.Checked})
 
             ' The panel stays disabled and the marquee runs until KillVirusSuccessfully restores
             ' the idle state.
@@ -207,7 +207,7 @@ Public Class FmUSBVirusKiller
         End If
         tmpUpdateInfo += vbCrLf
 
-        If MsgBox(String.Format("最新版本更新項目包括：{0}是否要下載最新版本？", tmpUpdateInfo), CType(MsgBoxStyle.Information + MsgBoxStyle.YesNo + MsgBoxStyle.MsgBoxSetForeground, MsgBoxStyle), "USBVirusKiller") = MsgBoxResult.Yes Then
+        If MsgBox(String.Format("最新版本更新項目包括：{0}是否要下載最新版本？", tmpUpdateInfo), MsgBoxStyle.Information + MsgBoxStyle.YesNo + MsgBoxStyle.MsgBoxSetForeground, "USBVirusKiller") = MsgBoxResult.Yes Then
 
             llbGetLatest.Links(0).Visited = True
             ' Link 0 is the URL added in NoticeLatestVersionInfo. The label is only visible after
@@ -224,7 +224,7 @@ Public Class FmUSBVirusKiller
 
         Dim selectedDisk As String = If(params(0).ToString.Equals("本機"), Nothing, params(0).ToString.Substring(params(0).ToString.LastIndexOf("(") + 1).TrimEnd(")"c) & "\")
         Dim IsProtectVirus As Boolean = Boolean.Parse(params(1))
-        Dim FlagProtectAgain As Boolean = False
+        Dim FlagVirusFolderFound As Boolean = False
 
         Try
             '-刪除wscript.exe程序
@@ -299,7 +299,7 @@ Public Class FmUSBVirusKiller
                 If My.Computer.FileSystem.DirectoryExists(selectedDisk & "WindowsServices") Then
                     ' This flag is set only here, so the "_" restore step runs only on drives where
                     ' the worm folder existed.
-                    FlagProtectAgain = True
+                    FlagVirusFolderFound = True
                     My.Computer.FileSystem.DeleteDirectory(selectedDisk & "WindowsServices", FileIO.DeleteDirectoryOption.DeleteAllContents)
                     LogRecoder(String.Format("Deleted folder [WindowsServices] at {0}.", selectedDisk))
                 End If
@@ -343,14 +343,14 @@ Public Class FmUSBVirusKiller
                     End If
                 Next subDir
                 '-檢查第一層目錄下之Files
-                Dim diRoot = New DirectoryInfo(selectedDisk).GetFiles
-                For Each f In diRoot
+                Dim fiRoot = New DirectoryInfo(selectedDisk).GetFiles
+                For Each f In fiRoot
                     f.Attributes = FileAttributes.Normal
                     LogRecoder(String.Format("Cleared file [{0}] attributes.", f.FullName))
                 Next
 
                 '-移動資料夾內容、刪除資料夾
-                If FlagProtectAgain And My.Computer.FileSystem.DirectoryExists(selectedDisk & "_") Then
+                If FlagVirusFolderFound And My.Computer.FileSystem.DirectoryExists(selectedDisk & "_") Then
                     For Each ff As String In Directory.EnumerateDirectories(selectedDisk & "_")
                         My.Computer.FileSystem.MoveDirectory(ff, selectedDisk & ff.Substring(ff.LastIndexOf("\") + 1))
                         LogRecoder(String.Format("Moved folder [{0}] to [{1}].", ff, selectedDisk & ff.Substring(ff.LastIndexOf("\") + 1)))
@@ -382,7 +382,7 @@ Public Class FmUSBVirusKiller
 
             ' This event is raised on the worker thread, and its handler marshals itself to the UI
             ' thread.
-            RaiseEvent eventKillVirusSccussfully()
+            RaiseEvent eventKillVirusSuccessfully()
 
         Catch ex As Exception When Not TypeOf ex Is ThreadAbortException
             ' A file, folder or process that cannot be touched ends the run: the error is shown
@@ -403,7 +403,7 @@ Public Class FmUSBVirusKiller
             Me.Invoke(d)
         Else
             LogRecoder(String.Format("Killed {0} virus successfully.", If(cbDisk.SelectedIndex = 0, "Computer", "Computer and " + cbDisk.SelectedItem.ToString)))
-            If MsgBox(String.Format("本機{0}清理成功！是否顯示記錄檔？", If(cbDisk.SelectedIndex = 0, String.Empty, "與磁碟機 " + cbDisk.SelectedItem.ToString)) & " ", CType(MsgBoxStyle.Information + MsgBoxStyle.YesNo + MsgBoxStyle.MsgBoxSetForeground, MsgBoxStyle), "USBVirusKiller") = MsgBoxResult.Yes Then
+            If MsgBox(String.Format("本機{0}清理成功！是否顯示記錄檔？", If(cbDisk.SelectedIndex = 0, String.Empty, "與磁碟機 " + cbDisk.SelectedItem.ToString)) & " ", MsgBoxStyle.Information + MsgBoxStyle.YesNo + MsgBoxStyle.MsgBoxSetForeground, "USBVirusKiller") = MsgBoxResult.Yes Then
                 fmLogRecoder.ShowDialog()
             End If
             FormController(True, False)
@@ -492,7 +492,6 @@ Public Class FmUSBVirusKiller
     End Sub
 
     Protected Overrides Sub WndProc(ByRef m As Message)
-        Dim lock As New Object
         Try
             If m.Msg = 537 Then
                 Select Case m.WParam.ToInt32()
